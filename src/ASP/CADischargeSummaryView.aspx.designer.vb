@@ -10,6 +10,7 @@ Namespace ASP
 <CompilerGlobalScope()>
 Public Class casualty_cadischargesummaryview_aspx
     Inherits Global.Casualty_CADischargeSummaryView
+    Implements Global.System.Web.SessionState.IRequiresSessionState
 
     Private Shared __initialized As Boolean
     Private Shared __stringResource As Object

@@ -1,6 +1,8 @@
 Namespace Cylaza.Sysatro.CAS.Domain
 
     Public Class OpConsultBLL
+        Private vitalItems As DataTable
+
         ''' <summary>The consultation of the visit; an empty one when there is none.</summary>
         Public Function GetOpConsultation(visitSlNo As String, ptNo As String, doCode As String, ParamArray options() As Object) As OpConsultDto
             Dim consult As New OpConsultDto
@@ -27,7 +29,8 @@ Namespace Cylaza.Sysatro.CAS.Domain
         ''' <summary>A table row (name, value and unit) for each vital that has a value in the record; a value outside its panic range in red.</summary>
         Public Function EMRVitalswithPanicDataColorIndication(vitals As DataRow, ParamArray options() As Object) As String
             Dim rows As New StringBuilder
-            For Each item As DataRow In Db.Query("SELECT * FROM vital_item ORDER BY sort_order").Rows
+            If vitalItems Is Nothing Then vitalItems = Db.Query("SELECT * FROM vital_item ORDER BY sort_order")
+            For Each item As DataRow In vitalItems.Rows
                 Dim value = vitals(item("column_name").ToString())
                 If IsDBNull(value) OrElse value = 0 Then Continue For
                 Dim panic = (Not IsDBNull(item("panic_low")) AndAlso value < item("panic_low")) OrElse

@@ -26,6 +26,8 @@ INSERT INTO op_consultation (pt_no, visit_slno, do_code, visit_date, review_date
     ('P1001', 'CA1', 'D01', '2026-12-14 09:30', '2026-12-21', 'INS1', E'Plenty of oral fluids.\nReturn if the fever persists.', '', 'Mild dehydration'),
     ('P1001', 'CA2', 'D02', '2026-12-10 22:15', NULL, 'INS2', '', 'Sprained left ankle', ''),
     ('', 'CA3', 'D01', '2026-12-14 11:00', NULL, NULL, 'Ice packs twice a day.', 'Cut on the right palm', '');
+-- a visit saved with a zero consultation key
+INSERT INTO op_consultation (opn_key, pt_no, visit_slno, do_code, visit_date, complaints) VALUES (0, 'P1001', 'CA0', 'D01', '2026-12-13 10:00', 'Headache');
 
 INSERT INTO ca_observation VALUES ('P1001', 'CA1', 'D01', '2026-12-14 18:45');
 
@@ -59,7 +61,8 @@ INSERT INTO vitals (pt_no, visit_slno, ent_date, temperature, pulse, respiration
 INSERT INTO diagnosis VALUES
     ('P1001', 1, 'A90', 'Dengue fever', 1, 2, 'A90'),
     ('P1001', 1, 'R50.9', 'Fever, unspecified', 1, 1, NULL),
-    ('P1001', 1, 'E86.0', 'Dehydration', 2, 2, NULL);
+    ('P1001', 1, 'E86.0', 'Dehydration', 2, 2, NULL),
+    ('P1001', 0, 'R51', 'Headache', 1, 2, NULL);
 
 INSERT INTO prescription VALUES
     (1, 1, 'ITM1', 'CROCIN', 'PARACETAMOL', '500 mg', 1, 'tablet', 'Thrice daily', 'Oral', 3, 'D', 'Days', 'After food', 'N', NULL, 'Y', false),

@@ -197,8 +197,8 @@ Partial Class Casualty_CADischargeSummaryView
 
                 If disinsEdnSlno <> "" Then
                     If objEMRDT.Rows.Count > 0 Then
-                        If objEMRDT.Select("EDN_TYPE in ('" & ednType & "') ").Length > 0 Then
-                            EMRFilteredDT = objEMRDT.Select("EDN_TYPE in ('" & ednType & "')").CopyToDataTable()
+                        If objEMRDT.Select("EDN_TYPE in (" & ednType & ") ").Length > 0 Then
+                            EMRFilteredDT = objEMRDT.Select("EDN_TYPE in (" & ednType & ")").CopyToDataTable()
                         End If
                     End If
 
@@ -349,13 +349,15 @@ Partial Class Casualty_CADischargeSummaryView
             'Diagnosis
             Dim objDiag As New DiagnosisBLL
             Dim secdiag As Boolean = False
+            Dim prindiag As Boolean = False
             dt = objDiag.LoadDiagnosis(opDto.PatientNo, opDto.OpnKey, "", "")
             Dim rowCount As Integer = 1
             For Each drDiag As DataRow In dt.Select("", "ICD_LEVEL")
                 If drDiag.Item("ICD_LEVEL") = 2 And Not secdiag Then
                     secdiag = True
                     sb.Append("<div class='SubTextSummary'> Secondary Diagnosis </div>")
-                ElseIf drDiag.Item("ICD_LEVEL") = 1 Then
+                ElseIf drDiag.Item("ICD_LEVEL") = 1 And Not prindiag Then
+                    prindiag = True
                     sb.Append("<div class='SubTextSummary'> Principal Diagnosis </div>")
                 End If
                 If drDiag.Item("ICD_TYPE") = 1 Then
@@ -387,6 +389,8 @@ Partial Class Casualty_CADischargeSummaryView
             checkresult = 0
             If Val(opDto.OpnKey) > 0 Then
                 dt = Objprescription.LoadPrescription(Val(opDto.OpnKey), "N", "", "", "")
+            Else
+                dt = New DataTable
             End If
 
             Dim dtMultiVSNO As DataTable = Objprescription.LoadMultiDosage(Val(opDto.OpnKey), "", "N", "")
@@ -553,7 +557,7 @@ Partial Class Casualty_CADischargeSummaryView
                     Dim ms As New MemoryStream(DRImg)
                     Dim _img As HtmlImage = New HtmlImage()
                     Dim base64String As String = ""
-                    base64String = "data:image//png;base64," + Convert.ToBase64String(ms.ToArray(), 0, ms.ToArray().Length)
+                    base64String = "data:image/png;base64," + Convert.ToBase64String(ms.ToArray(), 0, ms.ToArray().Length)
                     _img.Src = base64String
                     sbSign.AppendLine("<img src='" & base64String & "'  alt='' />")
 
@@ -808,7 +812,7 @@ Partial Class Casualty_CADischargeSummaryView
 
         Try
             Using ms = New MemoryStream(bytes)
-                System.Drawing.Image.FromStream(ms)
+                System.Drawing.Image.FromStream(ms).Dispose()
             End Using
         Catch ex As ArgumentException
             gFn.AddToLogFile("Method Name : " & Reflection.MethodBase.GetCurrentMethod.Name & " , Exception Name: " & ex.Message & " Exception Source : " & ex.Source, Nothing, "", "")

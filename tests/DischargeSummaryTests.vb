@@ -26,12 +26,14 @@ Public Class DischargeSummaryTests
                           "'divArticleFinal'>A90 - Dengue fever", "'divArticle'>? R50.9 - Fever, unspecified", "Secondary Diagnosis",
                           "<label class='EMRPrescGeneric'>Paracetamol</label><label class='EMRPrescBrand'> (Crocin)</label>",
                           "Twice daily 1  D (before food)<br />Once daily  2  D<br />", "3<span style='color:red;text-align:right;font-weight:bold;'> E </span>",
-                          "<img src='data:image//png;base64,iVBOR"}
+                          "<img src='data:image/png;base64,iVBOR"}
             Assert.Contains(part, html)
         Next
         ' only the latest vitals
         Assert.Contains("14/12/2026 05:00:00 PM</th>", html)
         Assert.DoesNotContain("09:40:00 AM", html)
+        ' a visit saved with a zero consultation key has no medicines and keeps its diagnosis
+        Assert.Contains("R51 - Headache", New Browser("H01").Text("PT_NO=P1001&VisitNo=CA0&DoCode=D01"))
     End Sub
 
     <Fact>
@@ -69,12 +71,15 @@ Public Class DischargeSummaryTests
 
     <Fact>
     Public Sub SavedDynamicFormsReplaceComplaintsAndInstructions()
-        Dim html = New Browser("H01").Text(Visit1 & "&edntype=5&EdnSlno=11&DisInsEdnSlno=12&pageAction=Consultation")
-        Dim complaints = html.IndexOf("<td class='TableData'>Triage Category</td><td class='TableData'>Yellow</td>")
-        Dim instructions = html.IndexOf("<td class='TableData'>Discharge Advice</td>")
-        Assert.InRange(complaints, html.IndexOf("Complaints and Examination"), html.IndexOf(">Vitals<"))
-        Assert.True(instructions > html.IndexOf("Discharge Instructions"))
-        Assert.DoesNotContain("Fever (3 Days)", html)
+        ' one form type, or a list of them
+        For Each types In {"5", "5,6"}
+            Dim html = New Browser("H01").Text(Visit1 & $"&edntype={types}&EdnSlno=11&DisInsEdnSlno=12&pageAction=Consultation")
+            Dim complaints = html.IndexOf("<td class='TableData'>Triage Category</td><td class='TableData'>Yellow</td>")
+            Dim instructions = html.IndexOf("<td class='TableData'>Discharge Advice</td>")
+            Assert.InRange(complaints, html.IndexOf("Complaints and Examination"), html.IndexOf(">Vitals<"))
+            Assert.True(instructions > html.IndexOf("Discharge Instructions"))
+            Assert.DoesNotContain("Fever (3 Days)", html)
+        Next
     End Sub
 
     <Fact>

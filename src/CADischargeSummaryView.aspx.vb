@@ -134,16 +134,16 @@ Partial Class Casualty_CADischargeSummaryView
             Dim ednType As String = ""
             Dim icnSlno As String = ""
             If Len(Request("edntype")) > 0 Then
-                ednType = DirectCast(Request("edntype"), String)
+                ednType = Request("edntype")
             End If
 
             If Len(Request("EdnSlno")) > 0 Then
-                icnSlno = DirectCast(Request("EdnSlno"), String)
+                icnSlno = Request("EdnSlno")
             End If
 
             Dim disinsEdnSlno As String = ""
             If Len(Request("DisInsEdnSlno")) > 0 Then
-                disinsEdnSlno = DirectCast(Request("DisInsEdnSlno"), String)
+                disinsEdnSlno = Request("DisInsEdnSlno")
             End If
 
             If ednType <> "" Then
@@ -153,7 +153,7 @@ Partial Class Casualty_CADischargeSummaryView
                 Dim sAction As String = "NurseAssessment"
                 ''Loading Complaints
                 If Len(Request("pageAction")) > 0 Then
-                    sAction = DirectCast(Request("pageAction"), String)
+                    sAction = Request("pageAction")
                 End If
 
                 objEMRDT = objEMRIPDGBLL.GetEdnTypeofSavedData(opDto.PatientNo, opDto.VisitSlNo, "", Session("HoCode"), "", sAction, opDto.VisitDate, "", "OP", "CASUALITY", "")
@@ -314,7 +314,7 @@ Partial Class Casualty_CADischargeSummaryView
             Dim objOpBll As New VitalsBLL()
             Dim strMultiVitals As String = "N"
             If Len(Request("MultiVitals")) > 0 Then
-                strMultiVitals = DirectCast(Request("MultiVitals"), String)
+                strMultiVitals = Request("MultiVitals")
             End If
             dt = objOpBll.RetrieveByVisitDate(opDto.PatientNo, 10, opDto.VisitDate, opDto.VisitSlNo, strMultiVitals)
             ''Retrieving Latest Vitals Record

@@ -32,7 +32,7 @@ Partial Class Casualty_CADischargeSummaryView
         Dim strFutureImg As String = ""
 
         Try
-            Dim checkresult As Integer = 0
+            Dim medicineSlNo As Integer = 0
             Dim Objprescription As New PrescriptionBLL
             Dim header As String = ""
             Dim tempStrPres As String = ""
@@ -311,12 +311,12 @@ Partial Class Casualty_CADischargeSummaryView
             sb.Clear()
 
             'Vitals
-            Dim objOpBll As New VitalsBLL()
+            Dim objVitalsBll As New VitalsBLL()
             Dim strMultiVitals As String = "N"
             If Len(Request("MultiVitals")) > 0 Then
                 strMultiVitals = Request("MultiVitals")
             End If
-            dt = objOpBll.RetrieveByVisitDate(opDto.PatientNo, 10, opDto.VisitDate, opDto.VisitSlNo, strMultiVitals)
+            dt = objVitalsBll.RetrieveByVisitDate(opDto.PatientNo, 10, opDto.VisitDate, opDto.VisitSlNo, strMultiVitals)
             ''Retrieving Latest Vitals Record
             Dim drVit As DataRow = dt.Select("Temperature<>0 or Pulse<>0 or Respiration<>0 or SBP<>0 or WEIGHT<>0 or HEIGHT<>0 or BMI<>0 or BSA<>0 or HR<>0 or HEADC<>0 or BIRTHWEIGHT<>0 or WAISTC<>0 or HIPC<>0 or MIDARMC<>0 or HEADNECKC<>0 or SPO2<>0 or CRT<>0 or BGLEVEL<>0 or PAINSCORE<>0 or EWS<>0 ", "ENT_DATE desc").FirstOrDefault
             If dt.Rows.Count > 0 AndAlso Not drVit Is Nothing Then
@@ -386,7 +386,7 @@ Partial Class Casualty_CADischargeSummaryView
 
             'Medication
             Dim dosage As Double = 0
-            checkresult = 0
+            medicineSlNo = 0
             If Val(opDto.OpnKey) > 0 Then
                 dt = Objprescription.LoadPrescription(Val(opDto.OpnKey), "N", "", "", "")
             Else
@@ -417,7 +417,7 @@ Partial Class Casualty_CADischargeSummaryView
                 For Each drPresc As DataRow In dt.Rows
 
                     Dim multiFreqSbX As DataRow()
-                    checkresult = checkresult + 1
+                    medicineSlNo = medicineSlNo + 1
 
 
                     If Not IsDBNull(drPresc.Item("Dosage")) Then
@@ -427,7 +427,7 @@ Partial Class Casualty_CADischargeSummaryView
                     End If
 
                     sb.AppendLine("<tr>")
-                    sb.AppendLine("<td class='TableData'>" & checkresult & IIf(drPresc.Item("ExternalMedicine") = "Y", "<span style='color:red;text-align:right;font-weight:bold;'> E </span>", "") & "</td>")
+                    sb.AppendLine("<td class='TableData'>" & medicineSlNo & IIf(drPresc.Item("ExternalMedicine") = "Y", "<span style='color:red;text-align:right;font-weight:bold;'> E </span>", "") & "</td>")
 
                     If drSettings.EnableDuplicatePrescription AndAlso drPresc.Item("DISCMEDICINE") = "Y" Then
                         strPresDiscMedicine = "<span style='color:red;'>(Discharge medicine)</span>"

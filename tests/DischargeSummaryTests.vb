@@ -1,4 +1,4 @@
-''' <summary>The page's jobs, through the page as served, on the sample data (db/sample.sql).</summary>
+''' <summary>What the page does, through the page as served, on the sample data (db/sample.sql).</summary>
 Public Class DischargeSummaryTests
     Private Const Visit1 As String = "PT_NO=P1001&VisitNo=CA1&DoCode=D01"
 
